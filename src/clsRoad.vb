@@ -36,8 +36,7 @@ Public Class clsRoad
     Private m_strDescription As String = "none"
 
     ''' <summary>
-    ''' VolumeData copies this range onto every station before reading, so set it first.
-    ''' OccupancyData does not copy it, so there each station uses whatever range it already holds.
+    ''' VolumeData and OccupancyData copy this range onto every station before reading, so set it first.
     ''' </summary>
     Private m_dtStartDate As Date
     Private m_dtEndDate As Date
@@ -144,13 +143,14 @@ Public Class clsRoad
             Dim detCounter As Integer
             Dim station As clsStation
 
-            ' StartDate and EndDate are not pushed onto the stations here. Set them on the
-            ' stations, or read VolumeData first.
             Try
                 'Declaring for loop counter
                 For stationCounter = 0 To m_objStations.Count - 1
                     'Grab the station
                     station = CType(m_objStations(stationCounter), clsStation)
+                    ' As in VolumeData, the road's range is written onto the station first.
+                    station.StartDate = Me.m_dtStartDate
+                    station.EndDate = Me.m_dtEndDate
 
                     'Init the lowest occupancy for this station so trapping works
                     lowestOccupancy = 9999

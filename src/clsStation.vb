@@ -150,24 +150,21 @@ Public Class clsStation
 
     End Property
 
-    Public ReadOnly Property InvalidOccDataPoints(ByVal intStage As Integer) As Integer
+    Default Public ReadOnly Property InvalidOccDataPoints(ByVal intStage As Integer) As Integer
         Get
             Dim tempdet As clsDetector
             Dim tempData() As Double
             Dim intQuantityToReturn As Integer = 0, intCount As Integer
             Try
-                For intSimpleIndex As Integer = 0 To m_objDetectorArray.Item(intStage - 1).Count - 1
-                    tempdet = Me.m_objDetectorArray.Item(intStage - 1)(intSimpleIndex)
-                    ' Each detector gets the station's range before its occupancy is read, so the
-                    ' -1 count covers only that range.
-                    tempdet.StartDate = Me.m_dtStartDate
-                    tempdet.EndDate = Me.m_dtEndDate
-                    tempData = tempdet.OccupancyData
-                    For intCount = 0 To tempData.Length - 1
-                        ' Each -1 is one interval with no occupancy data, counted across all
-                        ' detectors.
-                        If tempData(intCount) = -1 Then intQuantityToReturn += 1
-                    Next
+                tempdet = Me.m_objDetectorArray.Item(intStage - 1)
+                ' The detector gets the station's range before its occupancy is read, so the
+                ' -1 count covers only that range.
+                tempdet.StartDate = Me.m_dtStartDate
+                tempdet.EndDate = Me.m_dtEndDate
+                tempData = tempdet.OccupancyData
+                For intCount = 0 To tempData.Length - 1
+                    ' Each -1 is one interval with no occupancy data.
+                    If tempData(intCount) = -1 Then intQuantityToReturn += 1
                 Next
                 Return intQuantityToReturn
             Catch MissingData As clsMissingDataException
@@ -244,10 +241,9 @@ Public Class clsStation
                             ' trailing comma or stray text adds no detector.
                             If IsNumeric(strLineBuffer(i).Trim) Then
                                 'Declare a new detector object to enter into station list, and determine if the 'negative flag is set
-                                objDetector = New clsDetector(CType(strLineBuffer(i).Trim(), Integer))
+                                objDetector = New clsDetector(Math.Abs(CType(strLineBuffer(i).Trim(), Integer)))
                                 ' A negative number in the file marks a detector whose data is
-                                ' subtracted. The detector is still built with the signed number,
-                                ' so "-12" creates detector -12 with NegateData set.
+                                ' subtracted, so "-12" creates detector 12 with NegateData set.
                                 If CType(strLineBuffer(i).Trim(), Integer) < 0 Then
                                     objDetector.NegateData = True
                                 End If
