@@ -21,33 +21,38 @@ Public Class CDUnZipNET
     Public MemoryBlockSize, MemoryBlockSizeH As Integer
     Public MemoryBlock As Byte()
 
+    ''' <summary>The entry names the last acioZIEnumerate read, in archive order.</summary>
+    Private m_strEntryNames As String()
+
     Public WriteOnly Property ActionDZ() As DUZACTION
         Set(ByVal Value As DUZACTION)
             ' A missing or unreadable archive raises the framework's own exception here.
-            Using archive As ZipArchive = Compression.ZipFile.OpenRead(ZIPFile)
-                Select Case Value
-                    Case DUZACTION.acioZIEnumerate
-                        ReturnCount = archive.Entries.Count
-                    Case DUZACTION.acioZIInfo
-                        ' Each call names the entry at UnZIPIndex and moves on to the next one.
-                        zi_FileName = archive.Entries(UnZIPIndex).FullName
-                        UnZIPIndex += 1
-                    Case DUZACTION.UNZIP_FILETOMEM
-                        Dim offset As Long = Join64(StartingOffsetH, StartingOffset)
-                        Dim size As Long = Join64(MemoryBlockSizeH, MemoryBlockSize)
-                        Dim data As New MemoryStream()
-                        Using entry As Stream = archive.Entries(UnZIPIndex).Open()
-                            entry.CopyTo(data)
-                        End Using
-                        ' Where the entry holds fewer bytes than asked for, the size becomes the
-                        ' count given.
-                        Dim count As Long = Math.Max(0, Math.Min(size, data.Length - offset))
-                        MemoryBlock = New Byte(CInt(count) - 1) {}
-                        If count > 0 Then Array.Copy(data.GetBuffer(), offset, MemoryBlock, 0, count)
-                        MemoryBlockSize = CInt(count)
-                        MemoryBlockSizeH = 0
-                End Select
-            End Using
+            Select Case Value
+                Case DUZACTION.acioZIEnumerate
+                    Using archive As ZipArchive = Compression.ZipFile.OpenRead(ZIPFile)
+                        m_strEntryNames = archive.Entries.Select(Function(entry) entry.FullName).ToArray()
+                    End Using
+                    ReturnCount = m_strEntryNames.Length
+                Case DUZACTION.acioZIInfo
+                    ' Each call names the entry at UnZIPIndex and moves on to the next one.
+                    zi_FileName = m_strEntryNames(UnZIPIndex)
+                    UnZIPIndex += 1
+                Case DUZACTION.UNZIP_FILETOMEM
+                    Dim offset As Long = Join64(StartingOffsetH, StartingOffset)
+                    Dim size As Long = Join64(MemoryBlockSizeH, MemoryBlockSize)
+                    Dim data As New MemoryStream()
+                    Using archive As ZipArchive = Compression.ZipFile.OpenRead(ZIPFile), _
+                          entry As Stream = archive.Entries(UnZIPIndex).Open()
+                        entry.CopyTo(data)
+                    End Using
+                    ' Where the entry holds fewer bytes than asked for, the size becomes the count
+                    ' given.
+                    Dim count As Long = Math.Max(0, Math.Min(size, data.Length - offset))
+                    MemoryBlock = New Byte(CInt(count) - 1) {}
+                    If count > 0 Then Array.Copy(data.GetBuffer(), offset, MemoryBlock, 0, count)
+                    MemoryBlockSize = CInt(count)
+                    MemoryBlockSizeH = 0
+            End Select
         End Set
     End Property
 
