@@ -53,12 +53,14 @@ Public Class clsDataFile
             ' that position. A duplicate name makes Hashtable.Add throw, which is reported as a
             ' corrupt file.
             Dim count As Integer = m_objZipTool.ReturnCount
-            m_objZipTool.UnZIPIndex = 0
             For i As Integer = 0 To CInt(count) - 1
+                m_objZipTool.UnZIPIndex = i
                 m_objZipTool.ActionDZ = UnZipNet.CDUnZipNET.DUZACTION.acioZIInfo
                 m_strFileNames.Add(m_objZipTool.zi_FileName)
                 m_intIndexLookup.Add(m_objZipTool.zi_FileName, i)
             Next i
+        Catch e As FileNotFoundException
+            Throw
         Catch e As Exception
             Dim ex As New clsCustomException(e.Message)
             ex.DebugMessage = "The system failed to get a list of files from the .traffic file.  It is most likely corrupt."
@@ -86,7 +88,8 @@ Public Class clsDataFile
             For Each item As String In m_strFileNames
                 Dim i As Integer
                 ' Everything from the first dot is dropped, so "12.c30" and "12.o30" both give
-                ' detector 12, listed once. Non-numeric names are skipped.
+                ' detector 12, listed once. Names without a dot and non-numeric names are skipped.
+                If item.IndexOf(".") < 0 Then Continue For
                 Dim DetectorName As Object = item.Remove(item.IndexOf("."), item.Length - item.IndexOf("."))
 
                 If IsNumeric(DetectorName) Then

@@ -23,7 +23,7 @@ Public Class clsDetector
     Private m_intDetectorNumber As Integer
 
     ''' <summary>
-    ''' Sample interval in minutes.
+    ''' Sample interval in seconds.
     ''' </summary>
     Private m_intSampleInterval As Short
 
@@ -204,7 +204,7 @@ Public Class clsDetector
     ''' The last date in the data range
     ''' </param>
     ''' <param name="SampleInterval">
-    ''' The number of minutes in each interval.
+    ''' The number of seconds in each interval.
     ''' </param>
     ''' <returns>An interger containing expected detecor data array sizes</returns>
     ''' <remarks>Might raise a range error</remarks>
@@ -213,15 +213,15 @@ Public Class clsDetector
 
         Try
 
-            ' Worked example: midnight to the next midnight at interval 30 gives 1440 / 30 = 48,
-            ' minus 1 = 47, the same upper bound the data properties allocate. CInt rounds halves
-            ' to even, so 45 minutes gives 2 and 75 minutes also gives 2. An interval of 0 divides
+            ' Worked example: midnight to the next midnight at interval 30 gives 86400 / 30 = 2880,
+            ' minus 1 = 2879, the same upper bound the data properties allocate. CInt rounds halves
+            ' to even, so 45 seconds gives 2 and 75 seconds also gives 2. An interval of 0 divides
             ' to infinity or NaN and CInt throws, which is wrapped here.
-            Dim minutes As Integer = CInt(DateDiff(DateInterval.Minute _
+            Dim seconds As Integer = CInt(DateDiff(DateInterval.Second _
                 , StartDate, EndDate))
 
             'This returns the expected number of datapoints
-            Return CInt(minutes / SampleInterval) - 1
+            Return CInt(seconds / SampleInterval) - 1
 
         Catch e As System.Exception
             Dim ce As New clsCustomException(e.Message)
@@ -260,7 +260,7 @@ Public Class clsDetector
 
             Try
 
-                size = CInt(DateDiff(DateInterval.Minute, Me.m_dtStartDate, _
+                size = CInt(DateDiff(DateInterval.Second, Me.m_dtStartDate, _
                     Me.m_dtEndDate))
 
                 ' Byte offset into the first day's entry, at two bytes per value. A 06:00 start
@@ -268,7 +268,7 @@ Public Class clsDetector
                 bytesForSelectCount = CInt(2 * (Me.m_dtStartDate.TimeOfDay.TotalSeconds / Me.m_intSampleInterval))
 
                 ' The upper bound follows the same rule as DataArraySize. For example, 06:00 to
-                ' 18:00 is 720 minutes, so 24 values.
+                ' 06:12 is 720 seconds, so 24 values.
                 occSecondData = New Double(CInt(size / Me.m_intSampleInterval) - 1) {}
 
                 ' Bytes still to read across all days, at two per value: 48 for the 24 values
@@ -311,7 +311,7 @@ Public Class clsDetector
                         'The count is in bytes.  Set it for the intial array load.
                         'And subsequent array loads handle the possibility of readind a partial byte.
                         'another reason to enforce that store format
-                        'from the c30 and v30 on disk is by minute value.
+                        'from the c30 and v30 on disk is by 30-second value.
 
                         zip.StartingOffset = bytesForSelectCount
                         zip.StartingOffsetH = 0
@@ -414,7 +414,7 @@ Public Class clsDetector
 
             Try
 
-                size = CInt(DateDiff(DateInterval.Minute, m_dtStartDate, m_dtEndDate))
+                size = CInt(DateDiff(DateInterval.Second, m_dtStartDate, m_dtEndDate))
 
                 ' Same offset rule as occupancy but at one byte per value, so a 06:00 start gives
                 ' 720.
@@ -546,7 +546,7 @@ Public Class clsDetector
     End Property
 
     ''' <summary>
-    ''' Returns an array of the dates of all data files referenced by this detector.
+    ''' Returns an array of the dates of the data files referenced by this detector that hold its occupancy.
     ''' </summary>
     ''' <value></value>
     ''' <returns>An array of dates</returns>
@@ -559,11 +559,14 @@ Public Class clsDetector
             Dim tempArray As ArrayList = New ArrayList(300)
             Dim datafile As clsDataFile
 
-            ' Takes the dates of every referenced file, whatever entries it holds, in referencing
-            ' order with duplicates kept.
+            ' Takes the dates of every referenced file with this detector's ".c30" or ".o30" entry,
+            ' in referencing order with duplicates kept.
             For counter As Integer = 0 To Me.m_objDataFiles.Count - 1
                 datafile = CType(Me.m_objDataFiles.Item(counter), clsDataFile)
-                tempArray.Add(datafile.DataDate)
+                If datafile.GetFileIndex(CStr(Me.m_intDetectorNumber) & ".c30") > -1 OrElse _
+                    datafile.GetFileIndex(CStr(Me.m_intDetectorNumber) & ".o30") > -1 Then
+                    tempArray.Add(datafile.DataDate)
+                End If
             Next
 
             ' add the item dates to the array

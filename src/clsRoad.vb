@@ -156,8 +156,8 @@ Public Class clsRoad
                     lowestOccupancy = 9999
 
                     'Find best occupancy at this station
-                    'Assume there are only three occupancy values at this station
-                    For detCounter = 1 To 3
+                    'One invalid occupancy count for each detector at this station
+                    For detCounter = 1 To station.DetectorList.Length
                         tempOcc = station(detCounter)
                         If tempOcc < lowestOccupancy Then
                             lowestOccupancy = tempOcc
@@ -309,6 +309,7 @@ Public Class clsRoad
         ' name that are neither numeric nor END are skipped, and so are numbers that match no
         ' remaining station. If either file name is empty, nothing is opened and an empty list is
         ' returned.
+        Dim strm As FileStream = Nothing
         Try
 
             'Declare an ArrayList that contains RoadSection objects to be returned
@@ -318,7 +319,6 @@ Public Class clsRoad
             Dim objStations As ArrayList = New ArrayList(1000)
 
             'Declare a new streamreader object to read the file
-            Dim strm As FileStream
             Dim io As StreamReader
 
             'Declare a string array for the line of data
@@ -346,9 +346,7 @@ Public Class clsRoad
 
                 line = io.ReadLine
 
-                ' Blank lines are not skipped. After Trim an empty line has no first character, so
-                ' the check for ";" throws and the whole import fails with the formatting error
-                ' below.
+                ' Blank lines are skipped, as are comment lines.
                 While Not line Is Nothing
 
                     'Trim all extra beginning and trailing spaces
@@ -357,8 +355,8 @@ Public Class clsRoad
                     'Split the line by commas
                     strRecord = line.Split(","c)
 
-                    'Check if the road is commented out.
-                    If Not strRecord(0).Chars(0) = ";" Then
+                    'Check if the line is blank or the road is commented out.
+                    If line <> "" AndAlso Not strRecord(0).Chars(0) = ";" Then
                         'Road isn't commented out
 
                         'Create a new road object
@@ -423,7 +421,7 @@ Public Class clsRoad
             Throw ce
         Catch ex As Exception
             ' Everything else becomes one clsCustomException carrying the original message. This
-            ' includes a bad number in CInt and a blank line.
+            ' includes a bad number in CInt.
             Dim ce As New clsCustomException(ex.Message)
             ce.DebugMessage = "Could not interpret the station " & _
                 "definition file given.  Check for proper formatting."
@@ -431,6 +429,9 @@ Public Class clsRoad
             ce.CallingFunction = "clsStation.BuildStationsFromFile"
 
             Throw ce
+        Finally
+            ' The road file is closed on failure too.
+            If Not strm Is Nothing Then strm.Close()
         End Try
 
     End Function

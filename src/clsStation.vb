@@ -175,6 +175,7 @@ Public Class clsStation
                 Dim EX As New clsCustomException("Data array mismatch")
                 EX.DebugMessage = "There was most likely a mismatch of sizes in data arrays.  Check the size of the station array, and the detector array."
                 EX.CallingFunction = "clsStation.InvalidOccDataPoints"
+                Throw EX
             End Try
 
         End Get
@@ -222,8 +223,8 @@ Public Class clsStation
                     ' detector numbers.
                     strLineBuffer = strParseBuffer.Split(",")
 
-                    'Skip comment lines, which start with a semicolon
-                    If strLineBuffer(0).Chars(0) <> ";" Then
+                    'Skip blank lines and comment lines, which start with a semicolon
+                    If strParseBuffer <> "" AndAlso strLineBuffer(0).Chars(0) <> ";" Then
 
                         ' The protected constructor starts the station with number -1 and
                         ' direction ReversibleorUnknown, and the number is assigned from the file
@@ -261,10 +262,10 @@ Public Class clsStation
                     strParseBuffer = objReader.ReadLine()
                 End While
 
+                ' Both the stream and the reader are closed before the station list is returned.
+                objFileStream.Close()
+                objReader.Close()
             End If
-            ' Both the stream and the reader are closed before the station list is returned.
-            objFileStream.Close()
-            objReader.Close()
 
             Return objStationArray
         Catch DefError As clsCustomException
@@ -281,6 +282,9 @@ Public Class clsStation
             NewError.DebugMessage = "Could not interpret the station definition file given.  Check for proper formatting."
             NewError.CallingFunction = "clsStation.BuildStationsFromFile"
             Throw NewError
+        Finally
+            ' A file that fails to parse is closed too.
+            If Not objFileStream Is Nothing Then objFileStream.Close()
         End Try
 
     End Function
@@ -479,6 +483,7 @@ Public Class clsStation
             Dim EX As New clsCustomException("Data array mismatch")
             EX.DebugMessage = "There was most likely a mismatch of sizes in data arrays.  Check the size of the station array, and the detector array."
             EX.CallingFunction = "clsStation.ProcessPrimaryVolume"
+            Throw EX
         End Try
 
     End Sub
@@ -535,6 +540,7 @@ Public Class clsStation
             Dim EX As New clsCustomException("Data array mismatch")
             EX.DebugMessage = "There was most likely a mismatch of sizes in data arrays.  Check the size of the station array, and the detector array.  It is also possible that an invalid detector level was specified. (1,2,3)"
             EX.CallingFunction = "clsStation.ProcessBackupVolume"
+            Throw EX
         End Try
     End Sub
 
@@ -584,6 +590,7 @@ Public Class clsStation
             Dim EX As New clsCustomException("Data array mismatch")
             EX.DebugMessage = "There was most likely a mismatch of sizes in data arrays.  Check the size of the station array, and the detector array."
             EX.CallingFunction = "clsStation.ProcessOccData"
+            Throw EX
         End Try
     End Sub
 

@@ -13,7 +13,7 @@ Public Class DataFileTests
 
     <Fact>
     Public Sub ListsEachDetectorOnce()
-        Dim file As New clsDataFile(WriteTraffic("20040315.traffic", "12.v30=1", "12.c30=1", "14.o30=1", "14.v30=1"))
+        Dim file As New clsDataFile(WriteTraffic("20040315.traffic", "12.v30=1", "readme=1", "12.c30=1", "14.o30=1", "14.v30=1"))
         Assert.Equal(New Object() {12, 14}, file.AvailableDetectors.ToArray())
     End Sub
 
@@ -37,11 +37,11 @@ Public Class DataFileTests
     <Fact>
     Public Sub MissingOrCorruptArchiveIsReported()
         File.Delete("20040101.traffic")
-        For Each name As String In {"20040101.traffic", WriteText("20040102.traffic", "not a zip")}
-            Dim e = Assert.Throws(Of clsCustomException)(Function() New clsDataFile(name))
-            Assert.Equal("clsdatafile.getfilelist", e.CallingFunction)
-            Assert.Contains("corrupt", e.DebugMessage)
-        Next
+        Dim missing = Assert.Throws(Of clsMissingDataException)(Function() New clsDataFile("20040101.traffic"))
+        Assert.Equal("clsDataFile.New(byval FileName as String)", missing.CallingFunction)
+        Dim corrupt = Assert.Throws(Of clsCustomException)(Function() New clsDataFile(WriteText("20040102.traffic", "not a zip")))
+        Assert.Equal("clsdatafile.getfilelist", corrupt.CallingFunction)
+        Assert.Contains("corrupt", corrupt.DebugMessage)
     End Sub
 
 End Class

@@ -2,14 +2,14 @@ Public Class DetectorTests
 
     <Fact>
     Public Sub ReadsVolumeFromTheStartOffsetWithOverRangeAsMinusOne()
-        Dim detector As New clsDetector(12, Six, Eight)
+        Dim detector As New clsDetector(12, Six, TwoPastSix)
         Assert.True(detector.ReferenceDataFile(WriteDay()))
         Assert.Equal(New Short() {5, 6, -1, 8}, detector.VolumeData)
     End Sub
 
     <Fact>
     Public Sub ReadsAcrossMidnightAndNeedsEveryDay()
-        Dim detector As New clsDetector(12, #3/15/2004 11:59:00 PM#, #3/16/2004 1:59:00 AM#)
+        Dim detector As New clsDetector(12, #3/15/2004 11:59:00 PM#, #3/16/2004 12:01:00 AM#)
         detector.ReferenceDataFile(New clsDataFile(WriteTraffic("20040315.traffic", "12.v30@2878=7 9")))
         Dim e = Assert.Throws(Of clsMissingDataException)(Function() detector.VolumeData)
         Assert.Equal(#3/16/2004#, e.DataDate)
@@ -24,7 +24,7 @@ Public Class DetectorTests
     <Fact>
     Public Sub ScalesC30AndO30OccupancyWithOverRangeAsMinusOne()
         Dim file As New clsDataFile(WriteTraffic("20040315.traffic", "12.c30=36 90 5000 0", "14.o30=255 1001 0 1000"))
-        Dim c30 As New clsDetector(12, Six, Eight), o30 As New clsDetector(14, Six, Eight)
+        Dim c30 As New clsDetector(12, Six, TwoPastSix), o30 As New clsDetector(14, Six, TwoPastSix)
         c30.ReferenceDataFile(file)
         o30.ReferenceDataFile(file)
         Assert.Equal(New Double() {2, 5, -1, 0}, c30.OccupancyData)
@@ -33,9 +33,9 @@ Public Class DetectorTests
 
     <Fact>
     Public Sub SizesDataArrayByInterval()
-        Assert.Equal(3, clsDetector.DataArraySize(Six, Eight, 30))
-        Assert.Equal(47, clsDetector.DataArraySize(#3/15/2004#, #3/16/2004#, 30))
-        Dim e = Assert.Throws(Of clsCustomException)(Function() clsDetector.DataArraySize(Six, Eight, 0))
+        Assert.Equal(3, clsDetector.DataArraySize(Six, TwoPastSix, 30))
+        Assert.Equal(2879, clsDetector.DataArraySize(#3/15/2004#, #3/16/2004#, 30))
+        Dim e = Assert.Throws(Of clsCustomException)(Function() clsDetector.DataArraySize(Six, TwoPastSix, 0))
         Assert.Equal("clsDetector.DataArraySize", e.CallingFunction)
     End Sub
 

@@ -7,7 +7,7 @@ Public Class RoadTests
 
     <Fact>
     Public Sub LoadsRoadsGivingEachStationToOneRoad()
-        Dim roads As ArrayList = RoadsFromFile("; road, stations", "I-5,1,END,7", "SR-520,7,1,3")
+        Dim roads As ArrayList = RoadsFromFile("; road, stations", "I-5,1,END,7", "", "SR-520,7,1,3")
         Dim first As clsRoad = roads(0), second As clsRoad = roads(1)
         Assert.Equal(2, roads.Count)
         Assert.Equal("I-5", first.RoadName)
@@ -21,7 +21,7 @@ Public Class RoadTests
     Public Sub MissingOrMalformedRoadFileIsReported()
         File.Delete("noroads.txt")
         Assert.Throws(Of clsCustomException)(Function() clsRoad.BuildRoadsFromFile("noroads.txt", WriteText("stations.txt", "1,12")))
-        Dim malformed = Assert.Throws(Of clsCustomException)(Function() RoadsFromFile("I-5,1", "", "SR-520,7"))
+        Dim malformed = Assert.Throws(Of clsCustomException)(Function() RoadsFromFile("I-5,1", "SR-520,99999999999"))
         Assert.Contains("proper formatting", malformed.DebugMessage)
     End Sub
 
@@ -30,7 +30,7 @@ Public Class RoadTests
         Dim road As clsRoad = CType(RoadsFromFile("I-5,1,7")(0), clsRoad)
         road.ReferenceDataFile(WriteDay())
         road.StartDate = Six
-        road.EndDate = Eight
+        road.EndDate = TwoPastSix
         Dim occupancy As ArrayList = road.OccupancyData
         Assert.Equal(New Double() {1.5, 2.5, 1, 5}, occupancy(0))
         Assert.Equal(New Double() {0.5, 2.5, 0, 5}, occupancy(1))

@@ -8,13 +8,13 @@ Public Class StationTests
         Dim station As clsStation = CType(StationsFromFile(line)(0), clsStation)
         station.ReferenceDataFile(WriteDay())
         station.StartDate = Six
-        station.EndDate = Eight
+        station.EndDate = TwoPastSix
         Return station
     End Function
 
     <Fact>
     Public Sub LoadsStationsSkippingCommentsWithSubtractedDetectorsByNumber()
-        Dim stations As ArrayList = StationsFromFile("; station, detectors", "1,12,14", "7, 12, -14, x")
+        Dim stations As ArrayList = StationsFromFile("; station, detectors", "1,12,14", "", "7, 12, -14, x")
         Assert.Equal(2, stations.Count)
         Assert.Equal(1, stations(0).StationNumber)
         Assert.Equal(7, stations(1).StationNumber)
@@ -57,6 +57,7 @@ Public Class StationTests
         Dim station As clsStation = StationWithDay("1,12,14")
         Assert.Equal(0, station(1))
         Assert.Equal(2, station(2))
+        Assert.Equal("Data array mismatch", Assert.Throws(Of clsCustomException)(Function() station(3)).Message)
     End Sub
 
     <Fact>

@@ -46,6 +46,6 @@ Module TrafficFiles
     End Function
 
     ReadOnly Property Six As Date = #3/15/2004 6:00:00 AM#
-    ReadOnly Property Eight As Date = #3/15/2004 8:00:00 AM#
+    ReadOnly Property TwoPastSix As Date = #3/15/2004 6:02:00 AM#
 
 End Module

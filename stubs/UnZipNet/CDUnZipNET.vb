@@ -34,9 +34,8 @@ Public Class CDUnZipNET
                     End Using
                     ReturnCount = m_strEntryNames.Length
                 Case DUZACTION.acioZIInfo
-                    ' Each call names the entry at UnZIPIndex and moves on to the next one.
+                    ' Names the entry at UnZIPIndex.
                     zi_FileName = m_strEntryNames(UnZIPIndex)
-                    UnZIPIndex += 1
                 Case DUZACTION.UNZIP_FILETOMEM
                     Dim offset As Long = Join64(StartingOffsetH, StartingOffset)
                     Dim size As Long = Join64(MemoryBlockSizeH, MemoryBlockSize)
