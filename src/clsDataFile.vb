@@ -53,7 +53,7 @@ Public Class clsDataFile
             ' that position. A duplicate name makes Hashtable.Add throw, which is reported as a
             ' corrupt file.
             Dim count As Integer = m_objZipTool.ReturnCount
-            For i As Integer = 0 To CInt(count) - 1
+            For i As Integer = 0 To count - 1
                 m_objZipTool.UnZIPIndex = i
                 m_objZipTool.ActionDZ = UnZipNet.CDUnZipNET.DUZACTION.acioZIInfo
                 m_strFileNames.Add(m_objZipTool.zi_FileName)

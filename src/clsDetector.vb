@@ -355,9 +355,9 @@ Public Class clsDetector
 
                         If FileType = "c30" Then
 
-                            occSecondData(arrayindex) = CDbl(BitConverter.ToInt16(bytes, 0) / 18)
+                            occSecondData(arrayindex) = BitConverter.ToInt16(bytes, 0) / 18
                         ElseIf FileType = "o30" Then
-                            occSecondData(arrayindex) = CDbl(BitConverter.ToInt16(bytes, 0) / 10)
+                            occSecondData(arrayindex) = BitConverter.ToInt16(bytes, 0) / 10
                         End If
 
                         ' A value outside 0 to 100 is replaced by -1, so it cannot be mistaken for
