@@ -555,7 +555,6 @@ Public Class clsDetector
         Get
             ' With no referenced files, the ReDim to -1 gives an empty array, never Nothing.
             Dim bDateArray() As Date
-            Dim bCount As Integer = 0
             Dim tempArray As ArrayList = New ArrayList(300)
             Dim datafile As clsDataFile
 

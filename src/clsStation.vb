@@ -196,12 +196,11 @@ Public Class clsStation
     Public Shared Function BuildStationsFromFile(ByVal strFileName As String) As ArrayList
         'Declare necessary variables
         Dim objStationArray As New ArrayList() 'First create the statio array to be returned to the calling routine
-        Dim i, intStationCounter As Integer
+        Dim i As Integer
         Dim objReader As IO.StreamReader
         Dim objFileStream As IO.FileStream
         Dim objDetector As clsDetector
         Dim objStation As clsStation
-        intStationCounter = 0
 
         Dim strParseBuffer As String
         Dim strLineBuffer() As String
