@@ -248,11 +248,11 @@ Public Class clsDetector
             Dim counter As Integer
             Dim arrayindex As Integer = 0
             Dim bytes(1) As Byte
-            Dim files As Integer
-            Dim bytesForSelectCount As Integer
+            Dim bytesToRead As Integer
+            Dim startOffset As Integer
             Dim firstFile As Boolean = True
             Dim occSecondData() As Double
-            Dim size As Integer
+            Dim seconds As Integer
             Dim dataFile As clsDataFile
             Dim arrayDates As ArrayList
             Dim zip As CDUnZipNET
@@ -260,20 +260,20 @@ Public Class clsDetector
 
             Try
 
-                size = CInt(DateDiff(DateInterval.Second, Me.m_dtStartDate, _
+                seconds = CInt(DateDiff(DateInterval.Second, Me.m_dtStartDate, _
                     Me.m_dtEndDate))
 
                 ' Byte offset into the first day's entry, at two bytes per value. A 06:00 start
                 ' gives 21600 / 30 = 720 values, so 1440 bytes.
-                bytesForSelectCount = CInt(2 * (Me.m_dtStartDate.TimeOfDay.TotalSeconds / Me.m_intSampleInterval))
+                startOffset = CInt(2 * (Me.m_dtStartDate.TimeOfDay.TotalSeconds / Me.m_intSampleInterval))
 
                 ' The upper bound follows the same rule as DataArraySize. For example, 06:00 to
                 ' 06:12 is 720 seconds, so 24 values.
-                occSecondData = New Double(CInt(size / Me.m_intSampleInterval) - 1) {}
+                occSecondData = New Double(CInt(seconds / Me.m_intSampleInterval) - 1) {}
 
                 ' Bytes still to read across all days, at two per value: 48 for the 24 values
                 ' above.
-                files = CInt(size / Me.m_intSampleInterval) * 2
+                bytesToRead = CInt(seconds / Me.m_intSampleInterval) * 2
 
                 'Outermost loop depends on the file collection
                 arrayDates = GetDates()
@@ -313,18 +313,18 @@ Public Class clsDetector
                         'another reason to enforce that store format
                         'from the c30 and v30 on disk is by 30-second value.
 
-                        zip.StartingOffset = bytesForSelectCount
+                        zip.StartingOffset = startOffset
                         zip.StartingOffsetH = 0
                         zip.MemoryBlockSizeH = 0
-                        ' 5760 is the offset bytesForSelectCount reaches at 24:00 (2 × 86400 /
+                        ' 5760 is the offset startOffset reaches at 24:00 (2 × 86400 /
                         ' 30), so the first day is read at most from the offset to its end. With
                         ' the example, Min(48, 5760 - 1440) = 48.
-                        zip.MemoryBlockSize = Min(files, 5760 - bytesForSelectCount)
+                        zip.MemoryBlockSize = Min(bytesToRead, 5760 - startOffset)
                         firstFile = False
                     Else
 
                         ' Later days start at their first byte and supply at most a full day.
-                        zip.MemoryBlockSize = Min(5760, files)
+                        zip.MemoryBlockSize = Min(5760, bytesToRead)
                         zip.StartingOffset = 0
                         'Truncate the file for the moving image
                     End If
@@ -372,7 +372,7 @@ Public Class clsDetector
 
                     ' Whatever this day supplied is taken off the total, so the last day reads
                     ' only what remains.
-                    files -= zip.MemoryBlockSize
+                    bytesToRead -= zip.MemoryBlockSize
                 Next
                 Return occSecondData
             Catch ce As clsCustomException
@@ -403,25 +403,25 @@ Public Class clsDetector
             Dim counter As Integer
 
             Dim firstFile As Boolean = True
-            Dim size As Integer
+            Dim seconds As Integer
             Dim tempVolumeArray() As Short
             Dim arrayindex As Integer = 0
-            Dim myFiles As Integer
-            Dim myBytes As Integer
+            Dim myBytesToRead As Integer
+            Dim myStartOffset As Integer
             Dim myDataFile As clsDataFile
             Dim arrayDates As ArrayList
             Dim myZip As CDUnZipNET
 
             Try
 
-                size = CInt(DateDiff(DateInterval.Second, m_dtStartDate, m_dtEndDate))
+                seconds = CInt(DateDiff(DateInterval.Second, m_dtStartDate, m_dtEndDate))
 
                 ' Same offset rule as occupancy but at one byte per value, so a 06:00 start gives
                 ' 720.
-                myBytes = CInt(m_dtStartDate.TimeOfDay.TotalSeconds / m_intSampleInterval)
-                tempVolumeArray = New Short(CInt(size / Me.m_intSampleInterval) - 1) {}
+                myStartOffset = CInt(m_dtStartDate.TimeOfDay.TotalSeconds / m_intSampleInterval)
+                tempVolumeArray = New Short(CInt(seconds / Me.m_intSampleInterval) - 1) {}
 
-                myFiles = CInt(size / Me.m_intSampleInterval)
+                myBytesToRead = CInt(seconds / Me.m_intSampleInterval)
 
                 'Outermost loop depends on the file collection
                 arrayDates = GetDates()
@@ -449,15 +449,15 @@ Public Class clsDetector
 
                         'Initualize items that retrieve from the c30 and v30 files
 
-                        myZip.StartingOffset = myBytes
+                        myZip.StartingOffset = myStartOffset
                         myZip.StartingOffsetH = 0
                         myZip.MemoryBlockSizeH = 0
-                        ' 2880 is the offset myBytes reaches at 24:00 (86400 / 30), so the first
+                        ' 2880 is the offset myStartOffset reaches at 24:00 (86400 / 30), so the first
                         ' day is read at most to its end.
-                        myZip.MemoryBlockSize = Min(myFiles, 2880 - myBytes)
+                        myZip.MemoryBlockSize = Min(myBytesToRead, 2880 - myStartOffset)
                         firstFile = False
                     Else
-                        myZip.MemoryBlockSize = Min(2880, myFiles)
+                        myZip.MemoryBlockSize = Min(2880, myBytesToRead)
                         myZip.StartingOffset = 0
                         'Truncate the file for the moving image
                     End If
@@ -486,7 +486,7 @@ Public Class clsDetector
                         arrayindex += 1
                     Next
 
-                    myFiles -= myZip.MemoryBlockSize
+                    myBytesToRead -= myZip.MemoryBlockSize
                 Next
                 Return tempVolumeArray
 
