@@ -15,7 +15,7 @@ Public Class clsRoad
     ''' </summary>
     ''' <remarks>This should be a public shared const so that the indexing variable can be used as an array index
     ''' somewhere.</remarks>
-    Private m_idRoadName As String
+    Private m_strRoadName As String
     ''' <summary>
     ''' Holds a list of related clsStation objects related to this road.
     ''' </summary>
@@ -51,10 +51,10 @@ Public Class clsRoad
     ''' <remarks>Make sure this name is the same as the name used in reports.</remarks>
     Public Property RoadName() As String
         Get
-            Return m_idRoadName
+            Return m_strRoadName
         End Get
         Set(ByVal Value As String)
-            m_idRoadName = Value
+            m_strRoadName = Value
         End Set
     End Property
     ''' <summary>
@@ -364,7 +364,7 @@ Public Class clsRoad
 
                         ' The name is the first field, trimmed. Names are not checked for
                         ' duplicates, so two lines with one name give two roads.
-                        objRoad.m_idRoadName = strRecord(0).Trim
+                        objRoad.m_strRoadName = strRecord(0).Trim
 
                         ' Starts at 1 to skip the name field.
                         For Index = 1 To strRecord.Length - 1
@@ -450,7 +450,7 @@ Public Class clsRoad
     ''' </summary>
     ''' <param name="Name">Road name as a string</param>
     Public Sub New(ByVal Name As String)
-        m_idRoadName = Name
+        m_strRoadName = Name
     End Sub
 
 #End Region

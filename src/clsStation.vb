@@ -545,9 +545,9 @@ Public Class clsStation
 
 
     ''' <summary>ProcessOccData will take the occupancy data from each detector in this station and add them together before averaging.  Values of -1 in a detector's data are skipped.</summary>
-    ''' <param name="intOccupancyData">Reference to the array that will hold the returned occupancy data.</param>
+    ''' <param name="dblOccupancyData">Reference to the array that will hold the returned occupancy data.</param>
     ''' <remarks>Throws clsCustomException object if data arrays are mismatched incorrectly or if an unknown error occurs. </remarks>
-    Private Sub ProcessOccData(ByRef intOccupancyData As Double())
+    Private Sub ProcessOccData(ByRef dblOccupancyData As Double())
         Dim tempdet As clsDetector
         Dim negate As Boolean, tempdata() As Double
         'Iterate through detectors and process to occ data table.
@@ -557,7 +557,7 @@ Public Class clsStation
                 tempdet = m_objDetectorArray.Item(intSimpleIndex)
                 negate = tempdet.NegateData
                 ' Each detector gets the station's dates first, so its occupancy array lines up
-                ' with intOccupancyData.
+                ' with dblOccupancyData.
                 tempdet.StartDate = Me.m_dtStartDate
                 tempdet.EndDate = Me.m_dtEndDate
                 tempdata = tempdet.OccupancyData()
@@ -567,19 +567,19 @@ Public Class clsStation
                     ' example, 20, 30 and -1 give (20 + 30) / 3 = 16.67.
                     If tempdata(i) <> -1 Then
                         If negate Then
-                            intOccupancyData(i) -= tempdata(i)
+                            dblOccupancyData(i) -= tempdata(i)
                         Else
-                            intOccupancyData(i) += tempdata(i)
+                            dblOccupancyData(i) += tempdata(i)
                         End If
                     End If
                 Next i
             Next intSimpleIndex
 
             'Average occupancy data
-            For intSimpleIndex As Integer = 0 To intOccupancyData.Length - 1
+            For intSimpleIndex As Integer = 0 To dblOccupancyData.Length - 1
                 ' This is Double division, so a station with no detectors yields 0 / 0 = NaN in
                 ' every element instead of raising an error.
-                intOccupancyData(intSimpleIndex) = intOccupancyData(intSimpleIndex) / m_objDetectorArray.Count
+                dblOccupancyData(intSimpleIndex) = dblOccupancyData(intSimpleIndex) / m_objDetectorArray.Count
             Next
         Catch MissingData As clsMissingDataException
             Throw MissingData
