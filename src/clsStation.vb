@@ -198,7 +198,7 @@ Public Class clsStation
         Dim objStationArray As New ArrayList() 'First create the statio array to be returned to the calling routine
         Dim i As Integer
         Dim objReader As IO.StreamReader
-        Dim objFileStream As IO.FileStream
+        Dim objFileStream As IO.FileStream = Nothing
         Dim objDetector As clsDetector
         Dim objStation As clsStation
 
